@@ -407,7 +407,7 @@ Public Class Form1
                 PufferString2 = ""
                 For i As Integer = 1 To .BytesToRead
                     b = CByte(.ReadByte())
-                    PufferString2 = PufferString2 & Chr(b)
+                    PufferString2 = PufferString2 & ChrW(b)
                 Next
 
                 ' The first byte picks the reply: 'J' identify, 'K' result of a config write (170
@@ -464,13 +464,12 @@ Public Class Form1
 
                         AA = Convert.ToByte(PufferString2(4)) * 256
                         AA = AA + Convert.ToByte(PufferString2(5))
-                        SegmentLength.Value = AA
-
                         RefreshMode = Convert.ToByte(PufferString2(6))
+                        UpdateMaxVPixel()
+                        SegmentLength.Value = AA
 
 
                         UpdateMaxLedAnzeige()
-                        UpdateMaxVPixel()
 
                         ' weitere Daten einsetzen
                         Select Case RefreshMode
@@ -1309,15 +1308,12 @@ ExitFunc:
                     ' Die gespeicherten Daten könnten Out of Bounds liegen
                     StartAdresse.Value = CType(checkBounds(ADr, Convert.ToInt32(StartAdresse.Minimum), Convert.ToInt32(StartAdresse.Maximum)), Decimal)
                     Farben.Value = CType(checkBounds(Col, Convert.ToInt32(Farben.Minimum), Convert.ToInt32(Farben.Maximum)), Decimal)
-                    ' SegmentLength is clamped against the Maximum computed from the new colour
-                    ' count and the previous RefreshMode. The mode from the file is applied only
-                    ' on the next line.
-                    SegmentLength.Value = CType(checkBounds(Len, Convert.ToInt32(SegmentLength.Minimum), Convert.ToInt32(SegmentLength.Maximum)), Decimal)
                     RefreshMode = CType(checkBounds([Mod], 0, 4), Byte)
+                    UpdateMaxVPixel()
+                    SegmentLength.Value = CType(checkBounds(Len, Convert.ToInt32(SegmentLength.Minimum), Convert.ToInt32(SegmentLength.Maximum)), Decimal)
 
 
                     UpdateMaxLedAnzeige()
-                    UpdateMaxVPixel()
 
                     ' weitere Daten einsetzen
                     Select Case RefreshMode

@@ -1,0 +1,110 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports PixelConverterConfig_Tool
+Imports Xunit
+
+' The jobs that talk to the device, against the stand-in of stubs/Device.
+Public Class DeviceTests
+
+    Private Shared Sub Connect(ByVal w As Window, ByVal d As Device)
+        w.Connect(Device.Port)
+        Assert.True(w.WaitFor(Function() w.Messages.Count > 0))
+        w.Messages.Clear()
+    End Sub
+
+    <Fact>
+    Public Sub PortListShowsTheDevice()
+        Using d As New Device(), w As New Window()
+            w.Form.PortsRefresh.PerformClick()
+            Assert.Contains(Device.Port, w.Form.ComPorts.Items.Cast(Of String)())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ConnectOpensThePortAndTheDeviceAnswers()
+        Using d As New Device(), w As New Window()
+            w.Connect(Device.Port)
+            Assert.Equal(Color.FromArgb(0, 255, 0), w.Form.ComPorts.BackColor)
+            Assert.True(w.WaitFor(Function() w.Messages.Count > 0))
+            Assert.Contains("identify", d.Lines)
+            Assert.EndsWith("' verbunden", w.Messages.Single())
+        End Using
+        Using w As New Window()
+            w.Form.ComPorts.Items.Clear()
+            w.Form.ConnectButton.PerformClick()
+            Assert.Equal({"Bitte einen Port Auswählen !"}, w.Messages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ConfigureSendsTheSettingsToTheDevice()
+        Using d As New Device(), w As New Window()
+            Connect(w, d)
+            w.Form.StartAdresse.Value = 300
+            w.Form.Farben.Value = 4
+            w.Form.Refresh_10Hz.PerformClick()
+            w.Form.SegmentLength.Value = 2000
+            w.Form.Config_button.PerformClick()
+            Assert.True(w.WaitFor(Function() w.Messages.Count > 0))
+            Assert.Contains("config: start 300, colours 4, segment length 2000, mode 3, kept", d.Lines)
+            Assert.Equal({"Konfiguration erfolgreich !"}, w.Messages)
+        End Using
+        Using w As New Window()
+            w.Form.Config_button.PerformClick()
+            Assert.Equal({"Kein Port geöffnet !"}, w.Messages)
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData(130, 3, 1000, "Refresh_20Hz")>
+    <InlineData(1, 3, 150, "Refresh_DMX")>
+    Public Sub LoadFromDeviceSetsTheWindow(ByVal start As Integer, ByVal colours As Integer, ByVal segment As Integer, ByVal rate As String)
+        Using d As New Device()
+            Using w As New Window()
+                Connect(w, d)
+                w.Form.StartAdresse.Value = start
+                w.Form.Farben.Value = colours
+                w.Form.Controls.Find(rate, True).Cast(Of RadioButton)().Single().PerformClick()
+                w.Form.SegmentLength.Value = segment
+                w.Form.Config_button.PerformClick()
+                Assert.True(w.WaitFor(Function() w.Messages.Count > 0))
+            End Using
+            Using w As New Window()
+                Connect(w, d)
+                w.Form.LoadFromDeviceBtn.PerformClick()
+                Assert.True(w.WaitFor(Function() w.Messages.Count > 0))
+                Assert.Equal({"Daten geladen"}, w.Messages)
+                Assert.Equal(CDec(start), w.Form.StartAdresse.Value)
+                Assert.Equal(CDec(colours), w.Form.Farben.Value)
+                Assert.Equal(CDec(segment), w.Form.SegmentLength.Value)
+                Assert.True(w.Form.Controls.Find(rate, True).Cast(Of RadioButton)().Single().Checked)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FaderSendsItsChannel()
+        Using d As New Device(), w As New Window()
+            Connect(w, d)
+            w.Form.StartAdresse.Value = 100
+            w.Form.Kanal3.Value = 55
+            Assert.True(w.WaitFor(Function() d.Lines.Contains("dmx: 102=200")))
+            Assert.Equal("Kanal 102: 200", w.Form.ToolTip1.GetToolTip(w.Form.Kanal3))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DisconnectAndClosingCloseThePort()
+        Using d As New Device(), w As New Window()
+            Connect(w, d)
+            w.Form.DisconnectButton.PerformClick()
+            Assert.Equal(Color.FromArgb(255, 0, 0), w.Form.ComPorts.BackColor)
+            w.Form.Config_button.PerformClick()
+            Assert.Equal({"Kein Port geöffnet !"}, w.Messages)
+            w.Form.ConnectButton.PerformClick()
+            w.Form.Close()
+            Assert.Null(GetType(Form1).GetField("_Serial", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(w.Form))
+        End Using
+    End Sub
+End Class
