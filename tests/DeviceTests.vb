@@ -13,6 +13,16 @@ Public Class DeviceTests
         w.Messages.Clear()
     End Sub
 
+    ' Sets the values in the window and sends them with 'konfiguriere Gerät'.
+    Private Shared Sub Configure(ByVal w As Window, ByVal start As Integer, ByVal colours As Integer, ByVal rate As String, ByVal segment As Integer)
+        w.Form.StartAdresse.Value = start
+        w.Form.Farben.Value = colours
+        w.Form.Controls.Find(rate, True).Cast(Of RadioButton)().Single().PerformClick()
+        w.Form.SegmentLength.Value = segment
+        w.Form.Config_button.PerformClick()
+        Assert.True(w.WaitFor(Function() w.Messages.Count > 0))
+    End Sub
+
     <Fact>
     Public Sub PortListShowsTheDevice()
         Using d As New Device(), w As New Window()
@@ -27,7 +37,7 @@ Public Class DeviceTests
             w.Connect(Device.Port)
             Assert.Equal(Color.FromArgb(0, 255, 0), w.Form.ComPorts.BackColor)
             Assert.True(w.WaitFor(Function() w.Messages.Count > 0))
-            Assert.Contains("identify", d.Lines)
+            Assert.True(w.WaitFor(Function() d.Lines.Contains("identify")))
             Assert.EndsWith("' verbunden", w.Messages.Single())
         End Using
         Using w As New Window()
@@ -41,13 +51,8 @@ Public Class DeviceTests
     Public Sub ConfigureSendsTheSettingsToTheDevice()
         Using d As New Device(), w As New Window()
             Connect(w, d)
-            w.Form.StartAdresse.Value = 300
-            w.Form.Farben.Value = 4
-            w.Form.Refresh_10Hz.PerformClick()
-            w.Form.SegmentLength.Value = 2000
-            w.Form.Config_button.PerformClick()
-            Assert.True(w.WaitFor(Function() w.Messages.Count > 0))
-            Assert.Contains("config: start 300, colours 4, segment length 2000, mode 3, kept", d.Lines)
+            Configure(w, 300, 4, "Refresh_10Hz", 2000)
+            Assert.True(w.WaitFor(Function() d.Lines.Contains("config: start 300, colours 4, segment length 2000, mode 3, kept")))
             Assert.Equal({"Konfiguration erfolgreich !"}, w.Messages)
         End Using
         Using w As New Window()
@@ -57,18 +62,13 @@ Public Class DeviceTests
     End Sub
 
     <Theory>
-    <InlineData(130, 3, 1000, "Refresh_20Hz")>
-    <InlineData(1, 3, 150, "Refresh_DMX")>
-    Public Sub LoadFromDeviceSetsTheWindow(ByVal start As Integer, ByVal colours As Integer, ByVal segment As Integer, ByVal rate As String)
+    <InlineData(130, 3, "Refresh_20Hz", 1000)>
+    <InlineData(1, 3, "Refresh_DMX", 150)>
+    Public Sub LoadFromDeviceSetsTheWindow(ByVal start As Integer, ByVal colours As Integer, ByVal rate As String, ByVal segment As Integer)
         Using d As New Device()
             Using w As New Window()
                 Connect(w, d)
-                w.Form.StartAdresse.Value = start
-                w.Form.Farben.Value = colours
-                w.Form.Controls.Find(rate, True).Cast(Of RadioButton)().Single().PerformClick()
-                w.Form.SegmentLength.Value = segment
-                w.Form.Config_button.PerformClick()
-                Assert.True(w.WaitFor(Function() w.Messages.Count > 0))
+                Configure(w, start, colours, rate, segment)
             End Using
             Using w As New Window()
                 Connect(w, d)
