@@ -7,7 +7,7 @@ Imports Xunit
 ' The jobs that talk to the device, against the stand-in of stubs/Device.
 Public Class DeviceTests
 
-    Private Shared Sub Connect(ByVal w As Window, ByVal d As Device)
+    Private Shared Sub Connect(ByVal w As Window)
         w.Connect(Device.Port)
         Assert.True(w.WaitFor(Function() w.Messages.Count > 0))
         w.Messages.Clear()
@@ -50,7 +50,7 @@ Public Class DeviceTests
     <Fact>
     Public Sub ConfigureSendsTheSettingsToTheDevice()
         Using d As New Device(), w As New Window()
-            Connect(w, d)
+            Connect(w)
             Configure(w, 300, 4, "Refresh_10Hz", 2000)
             Assert.True(w.WaitFor(Function() d.Lines.Contains("config: start 300, colours 4, segment length 2000, mode 3, kept")))
             Assert.Equal({"Konfiguration erfolgreich !"}, w.Messages)
@@ -67,11 +67,11 @@ Public Class DeviceTests
     Public Sub LoadFromDeviceSetsTheWindow(ByVal start As Integer, ByVal colours As Integer, ByVal rate As String, ByVal segment As Integer)
         Using d As New Device()
             Using w As New Window()
-                Connect(w, d)
+                Connect(w)
                 Configure(w, start, colours, rate, segment)
             End Using
             Using w As New Window()
-                Connect(w, d)
+                Connect(w)
                 w.Form.LoadFromDeviceBtn.PerformClick()
                 Assert.True(w.WaitFor(Function() w.Messages.Count > 0))
                 Assert.Equal({"Daten geladen"}, w.Messages)
@@ -86,7 +86,7 @@ Public Class DeviceTests
     <Fact>
     Public Sub FaderSendsItsChannel()
         Using d As New Device(), w As New Window()
-            Connect(w, d)
+            Connect(w)
             w.Form.StartAdresse.Value = 100
             w.Form.Kanal3.Value = 55
             Assert.True(w.WaitFor(Function() d.Lines.Contains("dmx: 102=200")))
@@ -97,7 +97,7 @@ Public Class DeviceTests
     <Fact>
     Public Sub DisconnectAndClosingCloseThePort()
         Using d As New Device(), w As New Window()
-            Connect(w, d)
+            Connect(w)
             w.Form.DisconnectButton.PerformClick()
             Assert.Equal(Color.FromArgb(255, 0, 0), w.Form.ComPorts.BackColor)
             w.Form.Config_button.PerformClick()
