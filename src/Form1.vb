@@ -510,6 +510,7 @@ Public Class Form1
                     If b = Asc("f") Then
                         reading = True
                     Else
+                        Dim escaped As Boolean = reading
                         If reading Then
                             If b = 1 Then b = &H98
                             If b = 2 Then b = Asc("f")
@@ -533,10 +534,10 @@ Public Class Form1
 
 
                                 ' Erneutes Startbyte 0x98: Paket verwerfen
-                                If b = &H98 Then
-                                    ' A second start byte inside the data throws away the packet
-                                    ' being collected. The state machine then waits for a fresh
-                                    ' start byte.
+                                If b = &H98 And Not escaped Then
+                                    ' A second, unescaped start byte inside the data throws away
+                                    ' the packet being collected. The state machine then waits for
+                                    ' a fresh start byte. An escaped 0x98 (0x66 0x01) is data.
                                     AVRFlashPacketState = eAVRFlashPacketState.IDLE
                                     Exit Select
                                 End If

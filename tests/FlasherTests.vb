@@ -97,6 +97,8 @@ Public Class FlasherTests
                                     (Packet(&HAA, New Byte() {}), "Gerät bereit."),
                                     (Packet(&HAB, New Byte() {}), "Gerät wartet auf Daten..."),
                                     (Packet(&HDB, New Byte() {&H12, &HAB}), "Debug: 12 AB "),
+                                    (Packet(&HDB, New Byte() {&H12, &H98}), "Debug: 12 98 "),
+                                    (Packet(&HA9, New Byte() {&H68}), "Fehler aufgetreten: 104"),
                                     (Packet(&HF4, New Byte() {4, 1, &H2C}), "Setup: DMX Rate: 12C"),
                                     (Packet(&HF4, New Byte() {9, 7}), "Setup: [unknown]: 7"),
                                     (Packet(&HFD, New Byte() {&H12, 5}), "Product: unknown (ID: 0x125)"),
