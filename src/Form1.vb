@@ -179,13 +179,19 @@ Public Class Form1
         Dim aa() As Byte = New Byte() {}
         Dim Startadr As Int16 = 0
 
+        If Not Serial.IsOpen Then
+            MessageBox.Show("Kein Port geöffnet !")
+            Exit Sub
+        End If
+
         Startadr = CType(StartAdresse.Value, Int16)
-        Array.Resize(aa, 513)
+        Array.Resize(aa, 521)
         For b = 0 To 512
             aa(b) = 0
         Next
         ' Start code 0, then 0xFF on channels Startadr, Startadr + 4 and Startadr + 8. Start
-        ' address 1 lights channels 1, 5 and 9.
+        ' address 1 lights channels 1, 5 and 9. The 8 bytes past channel 512 are never sent, so
+        ' near the end only the channels up to 512 light.
         aa(0) = 0
         aa(Startadr) = &HFF
         aa(Startadr + 1) = 0
@@ -395,6 +401,8 @@ Public Class Form1
         ' Static, so an escape byte at the end of one DataReceived chunk still applies to the
         ' first byte of the next chunk.
         Static reading As Boolean = False
+        ' Bytes of a device reply that has not yet arrived whole.
+        Static pending As String = ""
 
         DirX = ""
 
@@ -404,11 +412,15 @@ Public Class Form1
             ' Avr-flash nicht aktiv, also bitstrom holen und auslesen
 
             If Not AvrFlasher.Checked Then
-                PufferString2 = ""
                 For i As Integer = 1 To .BytesToRead
                     b = CByte(.ReadByte())
-                    PufferString2 = PufferString2 & ChrW(b)
+                    pending = pending & ChrW(b)
                 Next
+                ' A reply can arrive over several events. It is read only when whole: 'J' 3 bytes,
+                ' 'L' 7, any other 2.
+                If pending.Length = 0 OrElse pending.Length < If(pending(0) = "L"c, 7, If(pending(0) = "J"c, 3, 2)) Then Exit Sub
+                PufferString2 = pending
+                pending = ""
 
                 ' The first byte picks the reply: 'J' identify, 'K' result of a config write (170
                 ' means success), 'L' settings read back.
@@ -549,7 +561,7 @@ Public Class Form1
                                 ElseIf AVRFlashPacketCnt = 2 Then
                                     AVRFlashPacket.datalen = b
                                 ElseIf AVRFlashPacketCnt = 3 Then
-                                    AVRFlashPacket.datalen += CType(b << 0, Byte)
+                                    AVRFlashPacket.datalen += CType(b, UShort) << 8
                                     Array.Resize(AVRFlashPacket.Buff, AVRFlashPacket.datalen)
                                 ElseIf AVRFlashPacketCnt = 4 Then
                                     AVRFlashPacket.chksum = b
@@ -880,6 +892,11 @@ Public Class Form1
 
     Private Sub btnFlashen_Click(sender As Object, e As EventArgs) Handles btnFlashen.Click
         Dim DirX(0 To 2) As Byte
+
+        If Not Serial.IsOpen Then
+            MessageBox.Show("Kein Port geöffnet !")
+            Exit Sub
+        End If
 
         AVRFlashFileName.Enabled = False
         ChangeAVRFlashFileName.Enabled = False
@@ -1280,7 +1297,7 @@ ExitFunc:
         If DRes = DialogResult.OK Then
 
 
-            Dim objReader As StreamReader
+            Dim objReader As StreamReader = Nothing
             Dim DirX As String
             Dim ADr, Col, Len, [Mod] As Int32
 
@@ -1344,6 +1361,7 @@ ExitFunc:
 
 
             Catch ex As Exception
+                If objReader IsNot Nothing Then objReader.Close()
                 Select Case Language
                     Case "deutsch"
                         MessageBox.Show(ex.Message, "Fehlerhafte Konfigurationsdatei !")

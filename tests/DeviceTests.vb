@@ -1,7 +1,9 @@
 Imports System.Drawing
+Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports PixelConverterConfig_Tool
+Imports PixelConverterDevice
 Imports Xunit
 
 ' The jobs that talk to the device, against the stand-in of stubs/Device.
@@ -80,6 +82,44 @@ Public Class DeviceTests
                 Assert.Equal(CDec(segment), w.Form.SegmentLength.Value)
                 Assert.True(w.Form.Controls.Find(rate, True).Cast(Of RadioButton)().Single().Checked)
             End Using
+        End Using
+    End Sub
+
+    ' The test plays the device itself and sends the 'L' reply in two pieces.
+    <Fact>
+    Public Sub LoadFromDeviceWaitsForTheWholeReply()
+        Const port As String = "/dev/ttyUSB7"
+        OpenPseudoTerminal(port)
+        Try
+            Using w As New Window()
+                w.Connect(port)
+                Send(New Byte() {Asc("L"), 0})
+                w.WaitFor(Function() False, 0.5)
+                Send(New Byte() {47, 3, 0, 150, 0})
+                Assert.True(w.WaitFor(Function() w.Messages.Count > 0))
+                Assert.Equal({"Daten geladen"}, w.Messages)
+                Assert.Equal(48D, w.Form.StartAdresse.Value)
+                Assert.Equal(150D, w.Form.SegmentLength.Value)
+            End Using
+        Finally
+            File.Delete(port)
+        End Try
+    End Sub
+
+    ' The test button is hidden; the test shows it.
+    <Fact>
+    Public Sub TestButtonLightsEveryFourthChannel()
+        Using d As New Device(), w As New Window()
+            w.Form.AvrFlasher.Checked = True
+            w.Form.TestButton.Visible = True
+            w.Form.TestButton.PerformClick()
+            Assert.Equal({"Kein Port geöffnet !"}, w.Messages)
+            Connect(w)
+            w.Form.TestButton.PerformClick()
+            Assert.True(w.WaitFor(Function() d.Lines.Contains("dmx: 1=255 5=255 9=255")))
+            w.Form.StartAdresse.Value = 510
+            w.Form.TestButton.PerformClick()
+            Assert.True(w.WaitFor(Function() d.Lines.Contains("dmx: 1=0 5=0 9=0 510=255")))
         End Using
     End Sub
 

@@ -32,6 +32,9 @@ Public Class FlasherTests
             Assert.Equal(hex, w.Form.AVRFlashFileName.Text)
             Assert.Equal(Color.FromArgb(0, 200, 0), w.Form.AVRFlashFileName.BackColor)
             Assert.True(w.Form.btnFlashen.Enabled)
+            w.Form.btnFlashen.PerformClick()
+            Assert.Equal({"Kein Port geöffnet !"}, w.Messages)
+            Assert.True(w.Form.AVRFlashFileName.Enabled AndAlso w.Form.ChangeAVRFlashFileName.Enabled)
         End Using
     End Sub
 
