@@ -905,7 +905,6 @@ Public Class Form1
         Threading.Thread.Sleep(1)
         Serial.BreakState = False
 
-        ' * Teil A
         DirX(0) = &H99
         DirX(1) = &H1
         ' The 0x99, 0x01 frame is sent before the HEX file is read, so it goes out even if
