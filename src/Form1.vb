@@ -400,7 +400,7 @@ Public Class Form1
 
         ' Static, so an escape byte at the end of one DataReceived chunk still applies to the
         ' first byte of the next chunk.
-        Static reading As Boolean = False
+        Static escapeNext As Boolean = False
         ' Bytes of a device reply that has not yet arrived whole.
         Static pending As String = ""
 
@@ -520,13 +520,13 @@ Public Class Form1
                     ' dropped and flags the next byte: 1 becomes 0x98 and 2 becomes 0x66. Other
                     ' bytes following an escape pass through unchanged.
                     If b = Asc("f") Then
-                        reading = True
+                        escapeNext = True
                     Else
-                        Dim escaped As Boolean = reading
-                        If reading Then
+                        Dim escaped As Boolean = escapeNext
+                        If escapeNext Then
                             If b = 1 Then b = &H98
                             If b = 2 Then b = Asc("f")
-                            reading = False
+                            escapeNext = False
                         End If
 
                         Select Case AVRFlashPacketState
