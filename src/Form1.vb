@@ -372,7 +372,7 @@ Public Class Form1
         ' Aktivieren des Timers
         DMXTimer.Enabled = True
 
-        Dim DirX As String = ""
+        Dim toolTipText As String = ""
 
         Select Case Language
 
@@ -381,22 +381,22 @@ Public Class Form1
                 ' 264 and the default LargeChange of 10, the highest reachable Value is 264 - 10 +
                 ' 1 = 255, giving 0. Fader Tag n is channel StartAdresse + n - 1, stored at the
                 ' same DMX index because index 0 holds the start code.
-                DirX = "Kanal " & (StartAdresse.Value + sender.Tag - 1).ToString() & ": " & (255 - sender.Value).ToString()
+                toolTipText = "Kanal " & (StartAdresse.Value + sender.Tag - 1).ToString() & ": " & (255 - sender.Value).ToString()
 
             Case "english"
-                DirX = "Channel" & (StartAdresse.Value + sender.Tag - 1).ToString() & ": " & (255 - sender.Value).ToString()
+                toolTipText = "Channel" & (StartAdresse.Value + sender.Tag - 1).ToString() & ": " & (255 - sender.Value).ToString()
 
         End Select
 
 
-        ToolTip1.SetToolTip(sender, DirX)
+        ToolTip1.SetToolTip(sender, toolTipText)
 
     End Sub
 
     ' Auf Daten warten
     Private Sub Serial_DataReceived(sender As Object, e As SerialDataReceivedEventArgs) Handles Serial.DataReceived
         Dim b As Byte
-        Dim DirX As String
+        Dim logText As String
 
         ' Static, so an escape byte at the end of one DataReceived chunk still applies to the
         ' first byte of the next chunk.
@@ -404,7 +404,7 @@ Public Class Form1
         ' Bytes of a device reply that has not yet arrived whole.
         Static pending As String = ""
 
-        DirX = ""
+        logText = ""
 
 
         With Serial
@@ -601,14 +601,14 @@ Public Class Form1
                                                     ' 0x34, 0x12 give 0x1234, which is looked up as the
                                                     ' four-digit upper-case key "1234".
                                                     ProductID = CType(AVRFlashPacket.Buff(0) + (CType(AVRFlashPacket.Buff(1), UInt16) << 8), UInt16)
-                                                    DirX = ProductID.ToString("X4")
-                                                    If Products.ProductIDs.ContainsKey(DirX) Then
-                                                        DirX = Products.ProductIDs(DirX).ProductName & " (ID: 0x" & DirX & ")"
+                                                    logText = ProductID.ToString("X4")
+                                                    If Products.ProductIDs.ContainsKey(logText) Then
+                                                        logText = Products.ProductIDs(logText).ProductName & " (ID: 0x" & logText & ")"
                                                     Else
-                                                        DirX = "unknown (ID: 0x" & DirX & ")"
+                                                        logText = "unknown (ID: 0x" & logText & ")"
                                                     End If
-                                                    Me.Invoke(DelAVRFlashTextOut, "Product: " & DirX)
-                                                    Me.Invoke(DelAVRFlashTextOut, "Bootloader bereit, Produkt: " & DirX)
+                                                    Me.Invoke(DelAVRFlashTextOut, "Product: " & logText)
+                                                    Me.Invoke(DelAVRFlashTextOut, "Bootloader bereit, Produkt: " & logText)
 
 
                                                 Case &HA1
@@ -638,48 +638,48 @@ Public Class Form1
 
                                                 Case &HDB
                                                     For j As Integer = 0 To (AVRFlashPacket.datalen - 1)
-                                                        DirX = DirX & Hex(AVRFlashPacket.Buff(j)) & " "
+                                                        logText = logText & Hex(AVRFlashPacket.Buff(j)) & " "
                                                     Next
-                                                    Me.Invoke(DelAVRFlashTextOut, "Debug: " & DirX)
+                                                    Me.Invoke(DelAVRFlashTextOut, "Debug: " & logText)
 
                                                 Case &HF4
-                                                    DirX = ""
+                                                    logText = ""
                                                     Select Case AVRFlashPacket.Buff(0)
 
                                                         Case 2
-                                                            DirX = "Device Mode: "
+                                                            logText = "Device Mode: "
                                                         Case 4
-                                                            DirX = "DMX Rate: "
+                                                            logText = "DMX Rate: "
                                                         Case 6
-                                                            DirX = "Terminator: "
+                                                            logText = "Terminator: "
                                                         Case 8
-                                                            DirX = "DMX Loss: "
+                                                            logText = "DMX Loss: "
 
                                                         Case Else
-                                                            DirX = "[unknown]: "
+                                                            logText = "[unknown]: "
                                                     End Select
                                                     ' Buff(0) selects the label. The remaining bytes are
                                                     ' appended as hex digits with no separators.
                                                     For j As Integer = 1 To (AVRFlashPacket.datalen - 1)
-                                                        DirX = DirX & Hex(AVRFlashPacket.Buff(j))
+                                                        logText = logText & Hex(AVRFlashPacket.Buff(j))
                                                     Next
-                                                    Me.Invoke(DelAVRFlashTextOut, "Setup: " & DirX)
+                                                    Me.Invoke(DelAVRFlashTextOut, "Setup: " & logText)
 
 
                                                 Case &HFD
-                                                    DirX = ""
+                                                    logText = ""
                                                     ' Unlike command 0xA0, this builds the key from the
                                                     ' bytes in received order, without zero padding.
                                                     ' Hex(5) is "5", so bytes 0x12, 0x05 give "125".
                                                     For j As Integer = 0 To (AVRFlashPacket.datalen - 1)
-                                                        DirX = DirX & Hex(AVRFlashPacket.Buff(j))
+                                                        logText = logText & Hex(AVRFlashPacket.Buff(j))
                                                     Next
-                                                    If Products.ProductIDs.ContainsKey(DirX) Then
-                                                        DirX = Products.ProductIDs(DirX).ProductName & " (ID: 0x" & DirX & ")"
+                                                    If Products.ProductIDs.ContainsKey(logText) Then
+                                                        logText = Products.ProductIDs(logText).ProductName & " (ID: 0x" & logText & ")"
                                                     Else
-                                                        DirX = "unknown (ID: 0x" & DirX & ")"
+                                                        logText = "unknown (ID: 0x" & logText & ")"
                                                     End If
-                                                    Me.Invoke(DelAVRFlashTextOut, "Product: " & DirX)
+                                                    Me.Invoke(DelAVRFlashTextOut, "Product: " & logText)
 
                                                 Case &HFE
                                                     CurrentAVRVer = ""
@@ -728,7 +728,6 @@ Public Class Form1
         Dim i As UInteger = 0
         Dim s As UShort = 0
         Dim LastFrame As Boolean = False
-        Dim DirX As String = ""
 
         ' Sende Block
         If AVRFlashState = eAVRFlashState.SEND_NEXT_DATA Then
@@ -891,7 +890,7 @@ Public Class Form1
     End Sub
 
     Private Sub btnFlashen_Click(sender As Object, e As EventArgs) Handles btnFlashen.Click
-        Dim DirX(0 To 2) As Byte
+        Dim frame(0 To 2) As Byte
 
         If Not Serial.IsOpen Then
             MessageBox.Show("Kein Port geöffnet !")
@@ -905,11 +904,11 @@ Public Class Form1
         Threading.Thread.Sleep(1)
         Serial.BreakState = False
 
-        DirX(0) = &H99
-        DirX(1) = &H1
+        frame(0) = &H99
+        frame(1) = &H1
         ' The 0x99, 0x01 frame is sent before the HEX file is read, so it goes out even if
         ' ReadFlashHEXFile fails.
-        Serial.Write(DirX, 0, 2)
+        Serial.Write(frame, 0, 2)
 
         StartAVRFlash()
     End Sub
@@ -944,7 +943,7 @@ Public Class Form1
 
     Private Function ReadFlashHEXFile() As Boolean
         Dim linebuf As String = ""
-        Dim DirX As String = ""
+        Dim hexByte As String = ""
         Dim CurrentLineNumber As UInteger = 0
         Dim CurrentRecordLen As Byte = 0
         Dim CurrentRecordAddress As UShort = 0
@@ -1004,9 +1003,9 @@ Public Class Form1
 
                     ' Zeichen nach Hex umwandeln
                     For CurrentPositionInFrame = 1 To linebuf.Length - 1 Step 2
-                        DirX = "&H" & linebuf.Substring(CurrentPositionInFrame, 2)
-                        If Not IsNumeric(DirX) Then
-                            AVRFlash.AppendText("Zeile: " & CurrentLineNumber.ToString() & ", Position: " & CurrentPositionInFrame.ToString() & ": " & DirX & " ist keine gültige Zahl!" & vbNewLine)
+                        hexByte = "&H" & linebuf.Substring(CurrentPositionInFrame, 2)
+                        If Not IsNumeric(hexByte) Then
+                            AVRFlash.AppendText("Zeile: " & CurrentLineNumber.ToString() & ", Position: " & CurrentPositionInFrame.ToString() & ": " & hexByte & " ist keine gültige Zahl!" & vbNewLine)
                             StopAVRFlash()
                             ReturnValue = False
                             ' Jumps past the loop to ExitFunc so the file is closed on this error
@@ -1015,7 +1014,7 @@ Public Class Form1
                         End If
                         ' CurrentPositionInFrame is always odd, so (pos - 1) / 2 is a whole
                         ' number: positions 1, 3, 5 fill Buff(0), Buff(1), Buff(2).
-                        Buff((CurrentPositionInFrame - 1) / 2) = CByte(Val(DirX))
+                        Buff((CurrentPositionInFrame - 1) / 2) = CByte(Val(hexByte))
                     Next
 
                     Array.Resize(num, 2)
@@ -1297,7 +1296,7 @@ ExitFunc:
 
 
             Dim objReader As StreamReader = Nothing
-            Dim DirX As String
+            Dim linebuf As String
             Dim ADr, Col, Len, [Mod] As Int32
 
 
@@ -1305,22 +1304,22 @@ ExitFunc:
 
                 objReader = My.Computer.FileSystem.OpenTextFileReader(OpenFileDialog1.FileName)
 
-                DirX = objReader.ReadLine
+                linebuf = objReader.ReadLine
                 ' The first line must match exactly. The next four lines are read in fixed order,
                 ' and only the text after the first '=' is parsed, so the key names are not
                 ' checked.
-                If DirX = "DXT DMX PRO Pixel Converter" Then
-                    DirX = objReader.ReadLine
-                    ADr = Convert.ToInt32(DirX.Substring(DirX.IndexOf("=") + 1))
+                If linebuf = "DXT DMX PRO Pixel Converter" Then
+                    linebuf = objReader.ReadLine
+                    ADr = Convert.ToInt32(linebuf.Substring(linebuf.IndexOf("=") + 1))
 
-                    DirX = objReader.ReadLine
-                    Col = Convert.ToInt32(DirX.Substring(DirX.IndexOf("=") + 1))
+                    linebuf = objReader.ReadLine
+                    Col = Convert.ToInt32(linebuf.Substring(linebuf.IndexOf("=") + 1))
 
-                    DirX = objReader.ReadLine
-                    Len = Convert.ToInt32(DirX.Substring(DirX.IndexOf("=") + 1))
+                    linebuf = objReader.ReadLine
+                    Len = Convert.ToInt32(linebuf.Substring(linebuf.IndexOf("=") + 1))
 
-                    DirX = objReader.ReadLine
-                    [Mod] = Convert.ToInt32(DirX.Substring(DirX.IndexOf("=") + 1))
+                    linebuf = objReader.ReadLine
+                    [Mod] = Convert.ToInt32(linebuf.Substring(linebuf.IndexOf("=") + 1))
 
                     ' Die gespeicherten Daten könnten Out of Bounds liegen
                     StartAdresse.Value = CType(checkBounds(ADr, Convert.ToInt32(StartAdresse.Minimum), Convert.ToInt32(StartAdresse.Maximum)), Decimal)
