@@ -64,7 +64,7 @@ Public Class Form1
     Private AVRFlashStartAddress As UInteger = 0
 
     ' Von der seriellen Schnittstelle gelesene Daten werden hier zwischengespeichert
-    Private PufferString2 As String
+    Private PufferString As String
 
     ' Delegaten zum sicheren Threadübergang
     Private Delegate Sub DelegateSub()
@@ -419,16 +419,16 @@ Public Class Form1
                 ' A reply can arrive over several events. It is read only when whole: 'J' 3 bytes,
                 ' 'L' 7, any other 2.
                 If pending.Length = 0 OrElse pending.Length < If(pending(0) = "L"c, 7, If(pending(0) = "J"c, 3, 2)) Then Exit Sub
-                PufferString2 = pending
+                PufferString = pending
                 pending = ""
 
                 ' The first byte picks the reply: 'J' identify, 'K' result of a config write (170
                 ' means success), 'L' settings read back.
-                Select Case Convert.ToByte(PufferString2(0))
+                Select Case Convert.ToByte(PufferString(0))
 
                     Case Asc("J")
 
-                        If Convert.ToByte(PufferString2(1)) = 0 And Convert.ToByte(PufferString2(2)) = 19 Then
+                        If Convert.ToByte(PufferString(1)) = 0 And Convert.ToByte(PufferString(2)) = 19 Then
                             Select Case Language
                                 Case "deutsch"
                                     MessageBox.Show("'DXT DMX Pixel Converter PRO' verbunden")
@@ -441,7 +441,7 @@ Public Class Form1
 
                     Case Asc("K")
 
-                        If Convert.ToByte(PufferString2(1)) = 170 Then
+                        If Convert.ToByte(PufferString(1)) = 170 Then
                             Select Case Language
                                 Case "deutsch"
                                     MessageBox.Show("Konfiguration erfolgreich !")
@@ -463,20 +463,20 @@ Public Class Form1
 
                         Dim AA As Integer = 0
 
-                        AA = Convert.ToByte(PufferString2(1)) * 256
-                        AA = AA + Convert.ToByte(PufferString2(2))
+                        AA = Convert.ToByte(PufferString(1)) * 256
+                        AA = AA + Convert.ToByte(PufferString(2))
                         ' The device value is shown one higher. Bytes 0x00, 0x2F give 47 and
                         ' appear as 48.
                         StartAdresse.Value = AA + 1
 
-                        AA = Convert.ToByte(PufferString2(3))
+                        AA = Convert.ToByte(PufferString(3))
 
                         Farben.Value = AA
 
 
-                        AA = Convert.ToByte(PufferString2(4)) * 256
-                        AA = AA + Convert.ToByte(PufferString2(5))
-                        RefreshMode = Convert.ToByte(PufferString2(6))
+                        AA = Convert.ToByte(PufferString(4)) * 256
+                        AA = AA + Convert.ToByte(PufferString(5))
+                        RefreshMode = Convert.ToByte(PufferString(6))
                         UpdateMaxVPixel()
                         SegmentLength.Value = AA
 
@@ -514,7 +514,7 @@ Public Class Form1
 
                 For i As Integer = 1 To .BytesToRead
                     b = CByte(.ReadByte())
-                    PufferString2 = PufferString2 & Chr(b)
+                    PufferString = PufferString & Chr(b)
 
                     ' Reverses the escaping that TimerAVRFlash_Tick applies on send. 'f' (0x66) is
                     ' dropped and flags the next byte: 1 becomes 0x98 and 2 becomes 0x66. Other
