@@ -73,8 +73,8 @@ Public Class Form1
     ''' status output and stopping happen on the UI thread.
     ''' </summary>
     Private DoStopAVRFlash As New DelegateSub(AddressOf StopAVRFlash)
-    Private Delegate Sub DelegateSub3(ByVal S As String)
-    Private DelAVRFlashTextOut As New DelegateSub3(AddressOf AVRFlashTextOut)
+    Private Delegate Sub DelegateStringSub(ByVal S As String)
+    Private DelAVRFlashTextOut As New DelegateStringSub(AddressOf AVRFlashTextOut)
 
     ' Produktinformationen
     Private ProductID As UShort                     ' Die ID des Produkts (zu Text konvertieren)
@@ -140,7 +140,7 @@ Public Class Form1
     End Sub
 
     ' Sendet Konfigurationsdaten an den Pixel Converter 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Config_button.Click
+    Private Sub Config_button_Click(sender As Object, e As EventArgs) Handles Config_button.Click
 
         Dim aa() As Byte = New Byte() {}
         Array.Resize(aa, 513)
@@ -296,7 +296,7 @@ Public Class Form1
 
     ' Port verbinden, Parameter setzten
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles ConnectButton.Click
+    Private Sub ConnectButton_Click(sender As Object, e As EventArgs) Handles ConnectButton.Click
 
         If ComPorts.Items.Count = 0 Then
             MessageBox.Show("Bitte einen Port Auswählen !")
