@@ -142,21 +142,21 @@ Public Class Form1
     ' Sendet Konfigurationsdaten an den Pixel Converter 
     Private Sub Config_button_Click(sender As Object, e As EventArgs) Handles Config_button.Click
 
-        Dim aa() As Byte = New Byte() {}
-        Array.Resize(aa, 513)
+        Dim frame() As Byte = New Byte() {}
+        Array.Resize(frame, 513)
         For b = 0 To 512
-            aa(b) = 0
+            frame(b) = 0
         Next
         ' 7-byte config frame: 0xA5, start address high/low, colours, segment length high/low,
         ' refresh mode. Start address 300 is sent as 0x01, 0x2C. Only these 7 of the 513 bytes are
         ' written.
-        aa(0) = &HA5
-        aa(1) = Convert.ToInt16(CType(StartAdresse.Value, Int16)) >> 8
-        aa(2) = (Convert.ToInt16(CType(StartAdresse.Value, Int16))) And 255
-        aa(3) = CType(Farben.Value, Byte)
-        aa(4) = Convert.ToInt16(CType(SegmentLength.Value, Int16)) >> 8
-        aa(5) = (Convert.ToInt16(CType(SegmentLength.Value, Int16))) And 255
-        aa(6) = RefreshMode
+        frame(0) = &HA5
+        frame(1) = Convert.ToInt16(CType(StartAdresse.Value, Int16)) >> 8
+        frame(2) = (Convert.ToInt16(CType(StartAdresse.Value, Int16))) And 255
+        frame(3) = CType(Farben.Value, Byte)
+        frame(4) = Convert.ToInt16(CType(SegmentLength.Value, Int16)) >> 8
+        frame(5) = (Convert.ToInt16(CType(SegmentLength.Value, Int16))) And 255
+        frame(6) = RefreshMode
         Try
 
             ' A BREAK of at least 1 ms comes before every frame, as at the start of a DMX packet.
@@ -164,7 +164,7 @@ Public Class Form1
             Serial.BreakState = True
             Threading.Thread.Sleep(1)
             Serial.BreakState = False
-            Serial.Write(aa, 0, 7)
+            Serial.Write(frame, 0, 7)
         Catch ex As Exception
             MessageBox.Show("Kein Port geöffnet !")
         End Try
@@ -176,7 +176,7 @@ Public Class Form1
     ' Schalt einen Kanal an
     Private Sub TestButton_Click(sender As Object, e As EventArgs) Handles TestButton.Click
 
-        Dim aa() As Byte = New Byte() {}
+        Dim frame() As Byte = New Byte() {}
         Dim Startadr As Int16 = 0
 
         If Not Serial.IsOpen Then
@@ -185,28 +185,28 @@ Public Class Form1
         End If
 
         Startadr = CType(StartAdresse.Value, Int16)
-        Array.Resize(aa, 521)
+        Array.Resize(frame, 521)
         For b = 0 To 512
-            aa(b) = 0
+            frame(b) = 0
         Next
         ' Start code 0, then 0xFF on channels Startadr, Startadr + 4 and Startadr + 8. Start
         ' address 1 lights channels 1, 5 and 9. The 8 bytes past channel 512 are never sent, so
         ' near the end only the channels up to 512 light.
-        aa(0) = 0
-        aa(Startadr) = &HFF
-        aa(Startadr + 1) = 0
-        aa(Startadr + 2) = 0
-        aa(Startadr + 3) = 0
-        aa(Startadr + 4) = &HFF
-        aa(Startadr + 5) = 0
-        aa(Startadr + 6) = 0
-        aa(Startadr + 7) = 0
-        aa(Startadr + 8) = &HFF
+        frame(0) = 0
+        frame(Startadr) = &HFF
+        frame(Startadr + 1) = 0
+        frame(Startadr + 2) = 0
+        frame(Startadr + 3) = 0
+        frame(Startadr + 4) = &HFF
+        frame(Startadr + 5) = 0
+        frame(Startadr + 6) = 0
+        frame(Startadr + 7) = 0
+        frame(Startadr + 8) = &HFF
 
         Serial.BreakState = True
         Threading.Thread.Sleep(1)
         Serial.BreakState = False
-        Serial.Write(aa, 0, 513)
+        Serial.Write(frame, 0, 513)
 
     End Sub
 
@@ -461,24 +461,24 @@ Public Class Form1
 
                     Case Asc("L")
 
-                        Dim AA As Integer = 0
+                        Dim deviceValue As Integer = 0
 
-                        AA = Convert.ToByte(PufferString(1)) * 256
-                        AA = AA + Convert.ToByte(PufferString(2))
+                        deviceValue = Convert.ToByte(PufferString(1)) * 256
+                        deviceValue = deviceValue + Convert.ToByte(PufferString(2))
                         ' The device value is shown one higher. Bytes 0x00, 0x2F give 47 and
                         ' appear as 48.
-                        StartAdresse.Value = AA + 1
+                        StartAdresse.Value = deviceValue + 1
 
-                        AA = Convert.ToByte(PufferString(3))
+                        deviceValue = Convert.ToByte(PufferString(3))
 
-                        Farben.Value = AA
+                        Farben.Value = deviceValue
 
 
-                        AA = Convert.ToByte(PufferString(4)) * 256
-                        AA = AA + Convert.ToByte(PufferString(5))
+                        deviceValue = Convert.ToByte(PufferString(4)) * 256
+                        deviceValue = deviceValue + Convert.ToByte(PufferString(5))
                         RefreshMode = Convert.ToByte(PufferString(6))
                         UpdateMaxVPixel()
-                        SegmentLength.Value = AA
+                        SegmentLength.Value = deviceValue
 
 
                         UpdateMaxLedAnzeige()
@@ -1237,20 +1237,20 @@ ExitFunc:
 
     Private Sub LoadFromDeviceBtn_Click(sender As Object, e As EventArgs) Handles LoadFromDeviceBtn.Click
 
-        Dim aa() As Byte = New Byte() {}
-        Array.Resize(aa, 513)
+        Dim frame() As Byte = New Byte() {}
+        Array.Resize(frame, 513)
         For b = 0 To 512
-            aa(b) = 0
+            frame(b) = 0
         Next
         ' Request for the stored settings. The device's answer arrives as an 'L' reply in
         ' Serial_DataReceived.
-        aa(0) = &HC3
+        frame(0) = &HC3
         Try
 
             Serial.BreakState = True
             Threading.Thread.Sleep(1)
             Serial.BreakState = False
-            Serial.Write(aa, 0, 2)
+            Serial.Write(frame, 0, 2)
         Catch ex As Exception
             MessageBox.Show("Kein Port geöffnet !")
         End Try
