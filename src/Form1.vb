@@ -151,11 +151,11 @@ Public Class Form1
         ' refresh mode. Start address 300 is sent as 0x01, 0x2C. Only these 7 of the 513 bytes are
         ' written.
         frame(0) = &HA5
-        frame(1) = Convert.ToInt16(CType(StartAdresse.Value, Int16)) >> 8
-        frame(2) = (Convert.ToInt16(CType(StartAdresse.Value, Int16))) And 255
+        frame(1) = CType(StartAdresse.Value, Int16) >> 8
+        frame(2) = CType(StartAdresse.Value, Int16) And 255
         frame(3) = CType(Farben.Value, Byte)
-        frame(4) = Convert.ToInt16(CType(SegmentLength.Value, Int16)) >> 8
-        frame(5) = (Convert.ToInt16(CType(SegmentLength.Value, Int16))) And 255
+        frame(4) = CType(SegmentLength.Value, Int16) >> 8
+        frame(5) = CType(SegmentLength.Value, Int16) And 255
         frame(6) = RefreshMode
         Try
 
@@ -241,7 +241,7 @@ Public Class Form1
 
         FaderAdressMin.Text = CStr(StartAdresse.Value)
         If StartAdresse.Value + 9 > 512 Then
-            FaderAdressMax.Text = CStr(512)
+            FaderAdressMax.Text = "512"
         Else
             FaderAdressMax.Text = StartAdresse.Value + 9
         End If
@@ -600,7 +600,7 @@ Public Class Form1
                                                     ' Little-endian: Buff(0) is the low byte. Bytes
                                                     ' 0x34, 0x12 give 0x1234, which is looked up as the
                                                     ' four-digit upper-case key "1234".
-                                                    ProductID = CType(AVRFlashPacket.Buff(0) + (CType(AVRFlashPacket.Buff(1), UInt16) << 8), UInt16)
+                                                    ProductID = AVRFlashPacket.Buff(0) + (CType(AVRFlashPacket.Buff(1), UInt16) << 8)
                                                     logText = ProductID.ToString("X4")
                                                     If Products.ProductIDs.ContainsKey(logText) Then
                                                         logText = Products.ProductIDs(logText).ProductName & " (ID: 0x" & logText & ")"
@@ -1262,9 +1262,7 @@ ExitFunc:
         SaveFileDialog1.Filter = "ini File|*.ini"
         SaveFileDialog1.Title = "Save the Pixel Converter Config File"
         SaveFileDialog1.OverwritePrompt = True
-        Dim DRes As DialogResult = SaveFileDialog1.ShowDialog()
-
-        If DRes = DialogResult.OK Then
+        If SaveFileDialog1.ShowDialog() = DialogResult.OK Then
             ' Empties the file first, because the writer below opens in append mode.
             File.WriteAllText(SaveFileDialog1.FileName, "")
             Dim objWriter As StreamWriter
@@ -1290,9 +1288,7 @@ ExitFunc:
         OpenFileDialog1.CheckPathExists = True
         OpenFileDialog1.Multiselect = False
 
-        Dim DRes As DialogResult = OpenFileDialog1.ShowDialog()
-
-        If DRes = DialogResult.OK Then
+        If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
 
 
             Dim objReader As StreamReader = Nothing
@@ -1322,11 +1318,11 @@ ExitFunc:
                     [Mod] = Convert.ToInt32(linebuf.Substring(linebuf.IndexOf("=") + 1))
 
                     ' Die gespeicherten Daten könnten Out of Bounds liegen
-                    StartAdresse.Value = CType(checkBounds(ADr, Convert.ToInt32(StartAdresse.Minimum), Convert.ToInt32(StartAdresse.Maximum)), Decimal)
-                    Farben.Value = CType(checkBounds(Col, Convert.ToInt32(Farben.Minimum), Convert.ToInt32(Farben.Maximum)), Decimal)
+                    StartAdresse.Value = checkBounds(ADr, Convert.ToInt32(StartAdresse.Minimum), Convert.ToInt32(StartAdresse.Maximum))
+                    Farben.Value = checkBounds(Col, Convert.ToInt32(Farben.Minimum), Convert.ToInt32(Farben.Maximum))
                     RefreshMode = CType(checkBounds([Mod], 0, 4), Byte)
                     UpdateMaxVPixel()
-                    SegmentLength.Value = CType(checkBounds(Len, Convert.ToInt32(SegmentLength.Minimum), Convert.ToInt32(SegmentLength.Maximum)), Decimal)
+                    SegmentLength.Value = checkBounds(Len, Convert.ToInt32(SegmentLength.Minimum), Convert.ToInt32(SegmentLength.Maximum))
 
 
                     UpdateMaxLedAnzeige()
